@@ -86,7 +86,7 @@ Public Class mybutton
         Dim rounded_reg As Region
         rounded_reg = New Region(rounded_path)
         ' Clips drawing and mouse hits to the outer oval.
-        Me.Region = rounded_reg
+        Me.Region = rounded_reg.Clone()
 
         Dim sml_reg As Region
         sml_reg = New Region(rounded_path2)
@@ -128,9 +128,8 @@ Public Class mybutton
         Dim y0 As Single = myrec2.Height / 2
         Dim base_x As Object
 
-        ' Spacing for 100 sample points, so x runs from 0 to 0.99 of the width and stops just
-        ' short of the right edge.
-        base_x = myrec2.Width / 100
+        ' Spacing for 100 sample points, so x runs from 0 to the whole width.
+        base_x = myrec2.Width / 99
 
         text_path.FontTOP = myfont
         text_path.FillColorTOP = mycolor
@@ -154,7 +153,7 @@ Public Class mybutton
         Next i
         mygraphpath.AddCurve(mypoints)
         text_path.PathDataTOP = mygraphpath.PathData
-        Me.BackgroundImage = text_path.TextOnPathBitmap()
+        pevent.DrawImage(text_path.TextOnPathBitmap(), myrec2.X - myfont.Height, myrec2.Y - myfont.Height)
 
     End Sub
     Protected Overloads Overrides Sub OnPaintBackground(ByVal pevent As PaintEventArgs)
