@@ -1,12 +1,15 @@
-Public Class mybuttonTests
-
-    Private Function 窗体(ByVal b As mybutton.mybutton) As Form
-        Dim f As New Form With {.BackColor = Color.Blue, .ClientSize = New Size(300, 200), .StartPosition = FormStartPosition.Manual, .Location = New Point(0, 0)}
-        f.Controls.Add(b)
+Public Module 宿主
+    ' A shown form, as a host program has, holding the control.
+    Public Function 窗体(ByVal c As Control) As Form
+        Dim f As New Form With {.BackColor = Color.Blue, .ClientSize = New Size(400, 200), .StartPosition = FormStartPosition.Manual, .Location = New Point(0, 0)}
+        f.Controls.Add(c)
         f.Show()
         Application.DoEvents()
         Return f
     End Function
+End Module
+
+Public Class mybuttonTests
 
     <Fact>
     Public Sub 画出椭圆按钮及其顶弧上的标题()

@@ -173,6 +173,26 @@ Partial Public Class data
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
         Me.Focus()
     End Sub
+    ''导航按钮：移过首条或末条时停在首条或末条（BOFAction、EOFAction）；无记录时不动
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        '下一条
+        If recordset.AbsolutePosition < recordset.RecordCount Then recordset.MoveNext()
+    End Sub
+
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        '末条
+        If recordset.RecordCount >= 1 Then recordset.MoveLast()
+    End Sub
+
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        '上一条
+        If recordset.AbsolutePosition > 1 Then recordset.MovePrevious()
+    End Sub
+
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        '首条
+        If recordset.RecordCount >= 1 Then recordset.MoveFirst()
+    End Sub
 #Region "日记操作"
     Private Sub 保存文件(ByVal 文件名 As String, ByVal 内容 As String)
         Try
