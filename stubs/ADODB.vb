@@ -16,9 +16,8 @@ Namespace ADODB
         Friend types As New List(Of String)
         Private rows As New List(Of Object())
         Private pos As Integer = -1
-        ' the record being added or changed, from its first change until Update
+        ' the record being added (pos past the last) or changed, from its first change until Update
         Private edit As Object()
-        Private adding As Boolean
         Private db As String
         Private table As String
         Private owner As Microsoft.VisualBasic.Compatibility.VB6.ADODC
@@ -103,24 +102,22 @@ Namespace ADODB
 
         Public Sub AddNew()
             edit = New Object(names.Count - 1) {}
-            adding = True
+            pos = rows.Count
         End Sub
 
         ''' <summary>Writes the new or changed record back to the table, every value as a parameter.</summary>
         Public Sub Update()
             If edit Is Nothing Then Return
-            Dim cols As String = String.Join(",", names.Select(Function(n) "[" & n & "]"))
+            Dim adding As Boolean = pos = rows.Count
             If adding Then
-                Exec("INSERT INTO " & table & " (" & cols & ") VALUES (" & String.Join(",", names.Select(Function(n, i) "@p" & i)) & ")", edit)
+                Exec("INSERT INTO " & table & " (" & String.Join(",", names.Select(Function(n) "[" & n & "]")) & ") VALUES (" & String.Join(",", names.Select(Function(n, i) "@p" & i)) & ")", edit)
                 rows.Add(edit)
-                pos = rows.Count - 1
             Else
                 Exec("UPDATE " & table & " SET " & String.Join(",", names.Select(Function(n, i) "[" & n & "]=@p" & i)) & Where(names.Count), edit.Concat(rows(pos)).ToArray())
                 rows(pos) = edit
             End If
             edit = Nothing
             owner?.Changed(If(adding, EventReasonEnum.adRsnAddNew, EventReasonEnum.adRsnUpdate))
-            adding = False
         End Sub
 
         ''' <summary>Deletes the current record from the table; it stays readable until the event has run.</summary>

@@ -9,37 +9,25 @@ Public Class mydatagridTests
             .Invoke(grid, New Object() {Message.Create(IntPtr.Zero, msg, IntPtr.Zero, IntPtr.Zero), key})
     End Function
 
+    ' A grid whose e_ events each add their name to 引发.
+    Private Function 表格(ByVal 引发 As List(Of String)) As mydatagrid.mydatagrid
+        Dim grid As New mydatagrid.mydatagrid
+        For Each ev As Reflection.EventInfo In grid.GetType().GetEvents()
+            Dim 名 As String = ev.Name
+            If 名.StartsWith("e_") Then ev.AddEventHandler(grid, [Delegate].CreateDelegate(ev.EventHandlerType, New Action(Sub() 引发.Add(名)), "Invoke"))
+        Next
+        Return grid
+    End Function
+
     <Fact>
     Public Sub 每个列出的键引发自己的事件并被处理()
-        Dim grid As New mydatagrid.mydatagrid
         Dim raised As New List(Of String)
-        AddHandler grid.e_Ins, Sub() raised.Add("Ins")
-        AddHandler grid.e_Del, Sub() raised.Add("Del")
-        AddHandler grid.e_enter, Sub() raised.Add("enter")
-        AddHandler grid.e_save, Sub() raised.Add("save")
-        AddHandler grid.e_Find, Sub() raised.Add("Find")
-        AddHandler grid.e_cancel, Sub() raised.Add("cancel")
-        AddHandler grid.e_Ecs, Sub() raised.Add("Ecs")
-        AddHandler grid.e_print, Sub() raised.Add("print")
-        AddHandler grid.e_F1, Sub() raised.Add("F1")
-        AddHandler grid.e_F2, Sub() raised.Add("F2")
-        AddHandler grid.e_F3, Sub() raised.Add("F3")
-        AddHandler grid.e_F4, Sub() raised.Add("F4")
-        AddHandler grid.e_F5, Sub() raised.Add("F5")
-        AddHandler grid.e_F6, Sub() raised.Add("F6")
-        AddHandler grid.e_F7, Sub() raised.Add("F7")
-        AddHandler grid.e_F8, Sub() raised.Add("F8")
-        AddHandler grid.e_F9, Sub() raised.Add("F9")
-        AddHandler grid.e_F10, Sub() raised.Add("F10")
-        AddHandler grid.e_F11, Sub() raised.Add("F11")
-        AddHandler grid.e_F12, Sub() raised.Add("F12")
-        AddHandler grid.e_PageDown, Sub() raised.Add("PageDown")
-        AddHandler grid.e_PageUp, Sub() raised.Add("PageUp")
+        Dim grid As mydatagrid.mydatagrid = 表格(raised)
         Dim 键() As Keys = {Keys.Insert, Keys.Delete, Keys.Enter, Keys.Control Or Keys.W, Keys.Control Or Keys.F, Keys.Cancel,
             Keys.Escape, Keys.Control Or Keys.P, Keys.F1, Keys.F2, Keys.F3, Keys.F4, Keys.F5, Keys.F6, Keys.F7, Keys.F8, Keys.F9,
             Keys.F10, Keys.F11, Keys.F12, Keys.PageDown, Keys.PageUp}
-        Dim names() As String = {"Ins", "Del", "enter", "save", "Find", "cancel", "Ecs", "print", "F1", "F2", "F3", "F4", "F5",
-            "F6", "F7", "F8", "F9", "F10", "F11", "F12", "PageDown", "PageUp"}
+        Dim names() As String = {"e_Ins", "e_Del", "e_enter", "e_save", "e_Find", "e_cancel", "e_Ecs", "e_print", "e_F1", "e_F2", "e_F3",
+            "e_F4", "e_F5", "e_F6", "e_F7", "e_F8", "e_F9", "e_F10", "e_F11", "e_F12", "e_PageDown", "e_PageUp"}
         For i As Integer = 0 To 键.Length - 1
             raised.Clear()
             Assert.True(按键(grid, 256, 键(i)), 键(i).ToString) ' WM_KEYDOWN
@@ -49,20 +37,17 @@ Public Class mydatagridTests
         For Each k As Keys In {Keys.F10, Keys.F1, Keys.Control Or Keys.W, Keys.Enter}
             Assert.True(按键(grid, 260, k))
         Next
-        Assert.Equal({"F10", "F1", "save", "enter"}, raised.Skip(1))
+        Assert.Equal({"e_F10", "e_F1", "e_save", "e_enter"}, raised.Skip(1))
     End Sub
 
     <Fact>
     Public Sub 未列出的键和其他消息什么也不引发()
-        Dim grid As New mydatagrid.mydatagrid
-        Dim raised As Integer = 0
-        AddHandler grid.e_F1, Sub() raised += 1
-        AddHandler grid.e_Ins, Sub() raised += 1
-        AddHandler grid.e_save, Sub() raised += 1
+        Dim raised As New List(Of String)
+        Dim grid As mydatagrid.mydatagrid = 表格(raised)
         For Each k As Keys In {Keys.Shift Or Keys.F1, Keys.A, Keys.Control Or Keys.Shift Or Keys.W, Keys.Alt Or Keys.Insert}
             Assert.False(按键(grid, 256, k), k.ToString)
         Next
         Assert.False(按键(grid, 257, Keys.F1)) ' WM_KEYUP
-        Assert.Equal(0, raised)
+        Assert.Empty(raised)
     End Sub
 End Class
