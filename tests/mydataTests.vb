@@ -93,6 +93,15 @@ Public Class mydataTests
     End Sub
 
     <Fact>
+    Public Sub 库名含mdb才打开缺失的库是错误()
+        Dim d As New mydata.data With {.DatabaseName = Path.ChangeExtension(库, ".db"), .RecordSource = "货物"}
+        Assert.Equal(0, d.recordset.RecordCount)
+        d.DatabaseName = Path.ChangeExtension(库, ".missing.mdb")
+        Assert.ThrowsAny(Of Exception)(Sub() d.RecordSource = "货物")
+        Assert.False(File.Exists(d.DatabaseName))
+    End Sub
+
+    <Fact>
     Public Sub 新增修改删除记录写入日记()
         Dim d As mydata.data = 打开("货物")
         ' No operator set: nothing is logged.
