@@ -18,6 +18,8 @@ Namespace ADODB
         Private pos As Integer = -1
         ' the record being added (pos past the last) or changed, from its first change until Update
         Private edit As Object()
+        ' the position before AddNew, for CancelUpdate
+        Private before As Integer
         Private db As String
         Private table As String
         Private owner As Microsoft.VisualBasic.Compatibility.VB6.ADODC
@@ -92,6 +94,7 @@ Namespace ADODB
 
         Friend Property Value(ByVal i As Integer) As Object
             Get
+                If edit Is Nothing AndAlso rows(pos) Is Nothing Then Throw New InvalidOperationException("Row handle referred to a deleted row or a row marked for deletion.")
                 Return If(edit, rows(pos))(i)
             End Get
             Set(ByVal v As Object)
@@ -102,13 +105,21 @@ Namespace ADODB
 
         Public Sub AddNew()
             edit = New Object(names.Count - 1) {}
+            before = pos
             pos = rows.Count
+        End Sub
+
+        ''' <summary>Drops the changes of the current record, or the record being added and goes back to the one before.</summary>
+        Public Sub CancelUpdate()
+            If edit IsNot Nothing And pos = rows.Count Then pos = before
+            edit = Nothing
         End Sub
 
         ''' <summary>Writes the new or changed record back to the table, every value as a parameter.</summary>
         Public Sub Update()
             If edit Is Nothing Then Return
             Dim adding As Boolean = pos = rows.Count
+            owner?.Changing(If(adding, EventReasonEnum.adRsnAddNew, EventReasonEnum.adRsnUpdate))
             If adding Then
                 Exec("INSERT INTO " & table & " (" & String.Join(",", names.Select(Function(n) "[" & n & "]")) & ") VALUES (" & String.Join(",", names.Select(Function(n, i) "@p" & i)) & ")", edit)
                 rows.Add(edit)
@@ -120,9 +131,11 @@ Namespace ADODB
             owner?.Changed(If(adding, EventReasonEnum.adRsnAddNew, EventReasonEnum.adRsnUpdate))
         End Sub
 
-        ''' <summary>Deletes the current record from the table; it stays readable until the event has run.</summary>
+        ''' <summary>Deletes the current record from the table; from then on it can no longer be read.</summary>
         Public Sub Delete()
+            owner?.Changing(EventReasonEnum.adRsnDelete)
             Exec("DELETE FROM " & table & Where(0), rows(pos))
+            rows(pos) = Nothing
             owner?.Changed(EventReasonEnum.adRsnDelete)
             rows.RemoveAt(pos)
             pos = Math.Min(pos, rows.Count - 1)
@@ -167,7 +180,7 @@ Namespace ADODB
                 If t.Contains("REAL") Or t.Contains("FLOA") Or t.Contains("DOUB") Then Return DataTypeEnum.adDouble
                 If t.Contains("DEC") Or t.Contains("NUM") Then Return DataTypeEnum.adDecimal
                 If t.Contains("DATE") Or t.Contains("TIME") Then Return DataTypeEnum.adDate
-                Return DataTypeEnum.adLongVarWChar
+                Return DataTypeEnum.adVarWChar
             End Get
         End Property
 
@@ -189,7 +202,7 @@ Namespace ADODB
         adDate = 7
         adBSTR = 8
         adDecimal = 14
-        adLongVarWChar = 203
+        adVarWChar = 202
     End Enum
 
     Public Enum EventReasonEnum

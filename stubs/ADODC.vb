@@ -6,6 +6,7 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
     Public Class ADODC
         Inherits Control
 
+        Public Event WillChangeRecord(ByVal adReason As ADODB.EventReasonEnum, ByVal cRecords As Integer, ByRef adStatus As ADODB.EventStatusEnum, ByVal pRecordset As ADODB.Recordset)
         Public Event RecordChangeComplete(ByVal adReason As ADODB.EventReasonEnum, ByVal cRecords As Integer, ByVal pError As ADODB.Error, ByRef adStatus As ADODB.EventStatusEnum, ByVal pRecordset As ADODB.Recordset)
 
         ' set by the designer and kept
@@ -27,6 +28,10 @@ Namespace Microsoft.VisualBasic.Compatibility.VB6
 
         Public Overrides Sub Refresh()
             Recordset.Open(RecordSource, Regex.Match(ConnectionString, "Data Source=([^;]*)").Groups(1).Value, Me)
+        End Sub
+
+        Friend Sub Changing(ByVal adReason As ADODB.EventReasonEnum)
+            RaiseEvent WillChangeRecord(adReason, 1, ADODB.EventStatusEnum.adStatusOK, Recordset)
         End Sub
 
         Friend Sub Changed(ByVal adReason As ADODB.EventReasonEnum)

@@ -41,6 +41,11 @@ Public Class mydataTests
         CType(d.Controls(按钮), Button).PerformClick()
     End Sub
 
+    ' re_add and re_edit take one value per field, in the fields' order.
+    Private Function 调用(ByVal d As mydata.data, ByVal 方法 As String, ByVal ParamArray 值() As Object) As String
+        Return GetType(mydata.data).GetMethod(方法, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(d, New Object() {值})
+    End Function
+
     <Fact>
     Public Sub 打开表后四个按钮移动记录两端停住()
         Dim d As mydata.data = 打开("货物")
@@ -109,6 +114,10 @@ Public Class mydataTests
         d.recordset.Update()
         Assert.False(File.Exists(日记))
         d.操作者姓名 = "张三"
+        ' No key name set: nothing is logged either, and the change is made.
+        d.recordset.Fields("单价").Value = 2.6
+        d.recordset.Update()
+        Assert.False(File.Exists(日记))
         d.设置主键 = "编号"
         d.recordset.AddNew()
         d.recordset.Fields("编号").Value = 4
@@ -130,5 +139,22 @@ Public Class mydataTests
         Assert.EndsWith("删除记录：编号=4", 行(2))
         d.Refresh()
         Assert.Equal("当前记录：1/总记录：3", d.text)
+    End Sub
+
+    <Fact>
+    Public Sub re_add和re_edit写入每个字段出错时不留下改动()
+        Dim d As mydata.data = 打开("货物")
+        Assert.Equal("增加记录成功！", 调用(d, "re_add", 4, "李", 5.5))
+        Assert.Equal("李", d.recordset.Fields("名称").Value)
+        Assert.Equal("记录修改成功！", 调用(d, "re_edit", 4, "李子", "6.5"))
+        ' A value that does not convert: an error is returned and nothing is left pending.
+        Assert.NotEqual("增加记录成功！", 调用(d, "re_add", 5, "杏", "贵"))
+        Assert.Equal(4, d.recordset.AbsolutePosition)
+        Assert.NotEqual("记录修改成功！", 调用(d, "re_edit", 4, "错", "贵"))
+        d.recordset.Update()
+        Dim 查 As mydata.data = 打开("货物")
+        Assert.Equal(4, 查.recordset.RecordCount)
+        查.recordset.MoveLast()
+        Assert.Equal(New Object() {4L, "李子", 6.5}, {查.recordset.Fields(0).Value, 查.recordset.Fields(1).Value, 查.recordset.Fields(2).Value})
     End Sub
 End Class

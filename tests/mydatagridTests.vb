@@ -49,5 +49,15 @@ Public Class mydatagridTests
         Next
         Assert.False(按键(grid, 257, Keys.F1)) ' WM_KEYUP
         Assert.Empty(raised)
+        ' An unlisted key goes on to the hosting form: its menu shortcut works while the grid has focus.
+        Dim 菜单项 As New MenuItem("打开") With {.Shortcut = Shortcut.CtrlO}
+        Dim 点击 As Integer = 0
+        AddHandler 菜单项.Click, Sub(s, e) 点击 += 1
+        Dim f As New Form With {.Menu = New MainMenu(New MenuItem() {菜单项})}
+        f.Controls.Add(grid)
+        Assert.True(按键(grid, 256, Keys.Control Or Keys.O))
+        Assert.Equal(1, 点击)
+        Assert.Empty(raised)
+        f.Dispose()
     End Sub
 End Class

@@ -98,8 +98,8 @@ Partial Public Class data
         connstr = "Provider=Microsoft.Jet.OLEDB.4.0;Persist Security Info=False;User ID=Admin;Data Source=" & Me.m_DatabaseName & ";"
 
         ''''''''''查询语句''''''''''''''''''''''''''''''''''
-        ab = InStr(Me.m_RecordSource, "select")
-        da = InStr(Me.m_RecordSource, "delete")
+        ab = InStr(1, Me.m_RecordSource, "select", CompareMethod.Text)
+        da = InStr(1, Me.m_RecordSource, "delete", CompareMethod.Text)
         de = InStr(Me.m_RecordSource, "SELECT")
         er = InStr(Me.m_RecordSource, "DELETE")
         i = ab + da + de + er
@@ -210,7 +210,7 @@ Partial Public Class data
     '
     Private Sub Adodc1_RecordChangeComplete(ByVal adReason As ADODB.EventReasonEnum, ByVal cRecords As Integer, ByVal pError As ADODB.Error, ByRef adStatus As ADODB.EventStatusEnum, ByVal pRecordset As ADODB.Recordset) Handles Adodc1.RecordChangeComplete
         Dim dd As String
-        If Me.操作者.Length >= 1 Then
+        If Me.操作者.Length >= 1 And Me.主健名.Length >= 1 Then
             Select Case adReason
                 '
                 Case ADODB.EventReasonEnum.adRsnAddNew
@@ -218,9 +218,9 @@ Partial Public Class data
                     保存文件(Application.StartupPath & "\" & "日记.txt", dd)
                     '
                 Case ADODB.EventReasonEnum.adRsnDelete
-                    dd = Me.操作者 & Now.ToString & "删除记录：" & Me.主健名 & "=" & pRecordset.Fields(主健名).Value & vbCrLf
+                    dd = Me.操作者 & Now.ToString & "删除记录：" & Me.主健名 & "=" & 删除键值 & vbCrLf
                     保存文件(Application.StartupPath & "\" & "日记.txt", dd)
-                    Debugger.Break()
+                    If Debugger.IsAttached Then Debugger.Break()
                     '
                 Case ADODB.EventReasonEnum.adRsnUpdate
                     dd = Me.操作者 & Now.ToString & "修改记录：" & Me.主健名 & "=" & pRecordset.Fields(主健名).Value & vbCrLf
@@ -228,6 +228,11 @@ Partial Public Class data
                     '
             End Select
         End If
+    End Sub
+    '删除之后记录不能再读，删除之前记下主键值
+    Private 删除键值 As Object
+    Private Sub Adodc1_WillChangeRecord(ByVal adReason As ADODB.EventReasonEnum, ByVal cRecords As Integer, ByRef adStatus As ADODB.EventStatusEnum, ByVal pRecordset As ADODB.Recordset) Handles Adodc1.WillChangeRecord
+        If adReason = ADODB.EventReasonEnum.adRsnDelete And Me.主健名.Length >= 1 Then 删除键值 = pRecordset.Fields(主健名).Value
     End Sub
 #End Region
 #Region "数据操作"
@@ -238,11 +243,11 @@ Partial Public Class data
         Try
             recordset.AddNew()
             '在AddNew与Update之间尽量不要出现UI操作；常结合事务处理
-            For i = 0 To text.GetUpperBound(0) - 1
+            For i = 0 To text.GetUpperBound(0)
                 If recordset.Fields(i).Type = ADODB.DataTypeEnum.adDate Or recordset.Fields(i).Type = 134 Then
                     recordset.Fields(i).Value = CDate(text(i))
                 End If
-                If recordset.Fields(i).Type = ADODB.DataTypeEnum.adBSTR Then
+                If recordset.Fields(i).Type = ADODB.DataTypeEnum.adBSTR Or recordset.Fields(i).Type = ADODB.DataTypeEnum.adVarWChar Then
                     recordset.Fields(i).Value = CStr(text(i))
                 End If
                 If recordset.Fields(i).Type = ADODB.DataTypeEnum.adDecimal Then
@@ -263,6 +268,7 @@ Partial Public Class data
             Next
             recordset.Update()
         Catch ex As Exception
+            recordset.CancelUpdate()
             re_add = ex.ToString
         End Try
     End Function
@@ -271,16 +277,18 @@ Partial Public Class data
         re_edit = "记录修改成功！"
         Dim i As Integer
         Try
-            For i = 0 To text.GetUpperBound(0) - 1
+            For i = 0 To text.GetUpperBound(0)
                 If InStr(recordset.Fields(i).Name, "日期") >= 1 Or InStr(recordset.Fields(i).Name, "时间") >= 1 Then
                     recordset.Fields(i).Value = CDate(text(i))
-                End If
-                If InStr(recordset.Fields(i).Name, "单价") >= 1 Or InStr(recordset.Fields(i).Name, "重量") >= 1 Or InStr(recordset.Fields(i).Name, "数量") >= 1 Or InStr(recordset.Fields(i).Name, "个数") >= 1 Then
+                ElseIf InStr(recordset.Fields(i).Name, "单价") >= 1 Or InStr(recordset.Fields(i).Name, "重量") >= 1 Or InStr(recordset.Fields(i).Name, "数量") >= 1 Or InStr(recordset.Fields(i).Name, "个数") >= 1 Then
                     recordset.Fields(i).Value = CDbl(text(i))
+                Else
+                    recordset.Fields(i).Value = text(i)
                 End If
             Next
             recordset.Update()
         Catch ex As Exception
+            recordset.CancelUpdate()
             re_edit = ex.ToString
         End Try
     End Function

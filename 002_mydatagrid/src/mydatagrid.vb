@@ -52,7 +52,7 @@ Partial Public Class mydatagrid
     ''' <summary>
     ''' Runs before the grid's own key handling. Returning True marks the key handled, so the grid's
     ''' built-in Enter, Delete, Escape and Page Up/Down behaviour never runs for the keys below. Any
-    ''' other key leaves the function without a Return and gets False, the Boolean default.
+    ''' other key goes to the base method, and on to the hosting form's menu shortcuts.
     ''' </summary>
     Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, ByVal keyData As System.Windows.Forms.Keys) As Boolean
         ' 256 and 260 are the Win32 WM_KEYDOWN and WM_SYSKEYDOWN codes. The second one arrives for
@@ -132,7 +132,7 @@ Partial Public Class mydatagrid
             End Select
 
         End If
-
+        Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
 
 End Class

@@ -25,7 +25,9 @@ Public Class TextOnPath
         Dim g As Graphics = Graphics.FromImage(bmp)
         g.SmoothingMode = SmoothingMode.AntiAlias
         g.TranslateTransform(h, h)
-        If ShowPath Then g.DrawPath(New Pen(ColorTOP), 路径)
+        Dim 笔 As New Pen(ColorTOP)
+        Dim 刷 As New SolidBrush(FillColorTOP)
+        If ShowPath Then g.DrawPath(笔, 路径)
         ' 把路径折成折线，记下每点距起点的长度
         路径.Flatten()
         Dim p() As PointF = 路径.PathPoints
@@ -61,11 +63,17 @@ Public Class TextOnPath
             m.Translate(p(j - 1).X + t * (p(j).X - p(j - 1).X), p(j - 1).Y + t * (p(j).Y - p(j - 1).Y))
             m.Rotate(CSng(Math.Atan2(p(j).Y - p(j - 1).Y, p(j).X - p(j - 1).X) * 180 / Math.PI))
             字.Transform(m)
-            g.FillPath(New SolidBrush(FillColorTOP), 字)
-            g.DrawPath(New Pen(ColorTOP), 字)
+            g.FillPath(刷, 字)
+            g.DrawPath(笔, 字)
+            字.Dispose()
+            m.Dispose()
             位置 += 宽(i)
         Next
         g.Dispose()
+        笔.Dispose()
+        刷.Dispose()
+        路径.Dispose()
+        sf.Dispose()
         Return bmp
     End Function
 End Class

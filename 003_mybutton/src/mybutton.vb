@@ -86,7 +86,9 @@ Public Class mybutton
         Dim rounded_reg As Region
         rounded_reg = New Region(rounded_path)
         ' Clips drawing and mouse hits to the outer oval.
+        Dim old_reg As Region = Me.Region
         Me.Region = rounded_reg.Clone()
+        If old_reg IsNot Nothing Then old_reg.Dispose()
 
         Dim sml_reg As Region
         sml_reg = New Region(rounded_path2)
@@ -99,7 +101,8 @@ Public Class mybutton
         pevent.Graphics.DrawPath(pen1, rounded_path2)
 
         ' Filled one pixel inside the inner outline so that outline stays visible.
-        pevent.Graphics.FillPath(New SolidBrush(m_椭圆色), rounded_path3)
+        Dim brush1 As New SolidBrush(m_椭圆色)
+        pevent.Graphics.FillPath(brush1, rounded_path3)
 
         Dim lgb As LinearGradientBrush
         ' Leaves only the ring between the outer and inner ovals for the gradient rim.
@@ -117,6 +120,14 @@ Public Class mybutton
         base_textH = (Me.Height - textH) / 2
 
         drawarcstr(Me.Text, pevent.Graphics, Font, Me.ForeColor, rounded_rec3)
+        rounded_path.Dispose()
+        rounded_path2.Dispose()
+        rounded_path3.Dispose()
+        rounded_reg.Dispose()
+        sml_reg.Dispose()
+        pen1.Dispose()
+        brush1.Dispose()
+        lgb.Dispose()
     End Sub
 
     Private Sub drawarcstr(ByVal text As String, ByVal pevent As Graphics, ByVal myfont As Font, ByVal mycolor As Color, ByVal myrec2 As Rectangle)
@@ -153,11 +164,14 @@ Public Class mybutton
         Next i
         mygraphpath.AddCurve(mypoints)
         text_path.PathDataTOP = mygraphpath.PathData
-        pevent.DrawImage(text_path.TextOnPathBitmap(), myrec2.X - myfont.Height, myrec2.Y - myfont.Height)
+        Using text_bmp As Bitmap = text_path.TextOnPathBitmap()
+            pevent.DrawImage(text_bmp, myrec2.X - myfont.Height, myrec2.Y - myfont.Height)
+        End Using
+        mygraphpath.Dispose()
 
     End Sub
     Protected Overloads Overrides Sub OnPaintBackground(ByVal pevent As PaintEventArgs)
-        Me.Refresh()
+        MyBase.OnPaintBackground(pevent)
     End Sub
     ''' <summary>
     ''' Base OnClick is not called, so only this class's own Click event is raised.
@@ -183,6 +197,7 @@ Public Class mybutton
         dashstyle_pen = New Pen(Color.Blue, 2)
         dashstyle_pen.DashStyle = Drawing2D.DashStyle.Dash
         pevent.DrawEllipse(dashstyle_pen, rounded_rec3)
+        dashstyle_pen.Dispose()
         pevent.Dispose()
     End Sub
     ''' <summary>
@@ -191,7 +206,7 @@ Public Class mybutton
     ''' </summary>
     Public Sub eat_object(ByVal x As Single, ByVal y As Single, ByVal eated_objects As System.Windows.Forms.Control.ControlCollection)
         Dim i As Object
-        Dim myreg As New Region
+        Dim myreg As Region
         Dim myrect As Rectangle
         myrect = New Rectangle(x - Width / 2, y - Height / 2, Width, Height)
         myreg = New Region(myrect)
@@ -207,6 +222,7 @@ Public Class mybutton
                 Exit For
             End If
         Next
+        myreg.Dispose()
     End Sub
 
     Protected Overloads Overrides Sub OnDockChanged(ByVal e As EventArgs)
