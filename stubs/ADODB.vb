@@ -111,7 +111,7 @@ Namespace ADODB
 
         ''' <summary>Drops the changes of the current record, or the record being added and goes back to the one before.</summary>
         Public Sub CancelUpdate()
-            If edit IsNot Nothing And pos = rows.Count Then pos = before
+            If pos = rows.Count Then pos = before
             edit = Nothing
         End Sub
 
@@ -119,7 +119,8 @@ Namespace ADODB
         Public Sub Update()
             If edit Is Nothing Then Return
             Dim adding As Boolean = pos = rows.Count
-            owner?.Changing(If(adding, EventReasonEnum.adRsnAddNew, EventReasonEnum.adRsnUpdate))
+            Dim reason As EventReasonEnum = If(adding, EventReasonEnum.adRsnAddNew, EventReasonEnum.adRsnUpdate)
+            owner?.Changing(reason)
             If adding Then
                 Exec("INSERT INTO " & table & " (" & String.Join(",", names.Select(Function(n) "[" & n & "]")) & ") VALUES (" & String.Join(",", names.Select(Function(n, i) "@p" & i)) & ")", edit)
                 rows.Add(edit)
@@ -128,7 +129,7 @@ Namespace ADODB
                 rows(pos) = edit
             End If
             edit = Nothing
-            owner?.Changed(If(adding, EventReasonEnum.adRsnAddNew, EventReasonEnum.adRsnUpdate))
+            owner?.Changed(reason)
         End Sub
 
         ''' <summary>Deletes the current record from the table; from then on it can no longer be read.</summary>
