@@ -203,7 +203,9 @@ Namespace ADODB
         adDate = 7
         adBSTR = 8
         adDecimal = 14
+        adDBTime = 134
         adVarWChar = 202
+        adLongVarWChar = 203
     End Enum
 
     Public Enum EventReasonEnum

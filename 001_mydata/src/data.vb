@@ -95,7 +95,7 @@ Partial Public Class data
     Public Sub rs_open()
         Dim ab, da, de, er As Integer
         Dim i As Integer
-        connstr = "Provider=Microsoft.Jet.OLEDB.4.0;Persist Security Info=False;User ID=Admin;Data Source=" & Me.m_DatabaseName & ";"
+        connstr = Me.m_DataSource_Type & Me.m_DatabaseName & ";"
 
         ''''''''''查询语句''''''''''''''''''''''''''''''''''
         ab = InStr(1, Me.m_RecordSource, "select", CompareMethod.Text)
@@ -244,7 +244,7 @@ Partial Public Class data
             recordset.AddNew()
             '在AddNew与Update之间尽量不要出现UI操作；常结合事务处理
             For i = 0 To text.GetUpperBound(0)
-                If recordset.Fields(i).Type = ADODB.DataTypeEnum.adDate Or recordset.Fields(i).Type = 134 Then
+                If recordset.Fields(i).Type = ADODB.DataTypeEnum.adDate Or recordset.Fields(i).Type = ADODB.DataTypeEnum.adDBTime Then
                     recordset.Fields(i).Value = CDate(text(i))
                 End If
                 If recordset.Fields(i).Type = ADODB.DataTypeEnum.adBSTR Or recordset.Fields(i).Type = ADODB.DataTypeEnum.adVarWChar Then
@@ -262,7 +262,7 @@ Partial Public Class data
                 If recordset.Fields(i).Type = ADODB.DataTypeEnum.adSingle Then
                     recordset.Fields(i).Value = CSng(text(i))
                 End If
-                If recordset.Fields(i).Type = 203 Then
+                If recordset.Fields(i).Type = ADODB.DataTypeEnum.adLongVarWChar Then
                     recordset.Fields(i).Value = CStr(text(i))
                 End If
             Next
