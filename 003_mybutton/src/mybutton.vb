@@ -7,7 +7,7 @@ Public Class mybutton
     Private is_focus As Boolean = False
     Private m_起始色 As Color = Color.White
     Private m_终止色 As Color = Color.Black
-    Private k As Integer = 3
+    Private m_阴影宽 As Integer = 3
     Private dash_show As Boolean = False
 
     Public Sub New()
@@ -51,10 +51,10 @@ Public Class mybutton
     End Property
     Public Property 阴影宽() As Integer
         Get
-            Return k
+            Return m_阴影宽
         End Get
         Set(ByVal Value As Integer)
-            k = Value
+            m_阴影宽 = Value
         End Set
     End Property
     Protected Overloads Overrides Sub OnPaint(ByVal pevent As PaintEventArgs)
@@ -66,12 +66,12 @@ Public Class mybutton
         Dim rounded_rec As Rectangle
         rounded_rec = New Rectangle(0, 0, Width - 1, Height - 1)
         Dim rounded_rec2 As Rectangle
-        ' Rim width k insets the inner ovals. With Width 100 and k 3, rec2 is 93 wide at 3 and
-        ' rec3 is 91 wide at 4. The inner oval is empty unless Width and Height exceed 2·k +
-        ' 3.
-        rounded_rec2 = New Rectangle(k, k, Width - 2 * k - 1, Height - 2 * k - 1)
+        ' Rim width m_阴影宽 insets the inner ovals. With Width 100 and a rim of 3, rec2 is 93 wide
+        ' at 3 and rec3 is 91 wide at 4. The inner oval is empty unless Width and Height exceed
+        ' 2·m_阴影宽 + 3.
+        rounded_rec2 = New Rectangle(m_阴影宽, m_阴影宽, Width - 2 * m_阴影宽 - 1, Height - 2 * m_阴影宽 - 1)
         Dim rounded_rec3 As Rectangle
-        rounded_rec3 = New Rectangle(k + 1, k + 1, Width - 2 * (k + 1) - 1, Height - 2 * (k + 1) - 1)
+        rounded_rec3 = New Rectangle(m_阴影宽 + 1, m_阴影宽 + 1, Width - 2 * (m_阴影宽 + 1) - 1, Height - 2 * (m_阴影宽 + 1) - 1)
         Dim rounded_path As GraphicsPath
         Dim rounded_path2 As GraphicsPath
         Dim rounded_path3 As GraphicsPath
@@ -110,15 +110,6 @@ Public Class mybutton
         lgb = New LinearGradientBrush(rounded_rec, m_起始色, m_终止色, LinearGradientMode.Horizontal)
         pevent.Graphics.FillRegion(lgb, rounded_reg)
 
-        Dim textW As Single
-        Dim textH As Single
-        textW = pevent.Graphics.MeasureString(Me.Text, Font).Width
-        textH = pevent.Graphics.MeasureString(Me.Text, Font).Height
-        Dim base_textW As Single
-        Dim base_textH As Single
-        base_textW = (Me.Width - textW) / 2
-        base_textH = (Me.Height - textH) / 2
-
         drawarcstr(Me.Text, pevent.Graphics, Font, Me.ForeColor, rounded_rec3)
         rounded_path.Dispose()
         rounded_path2.Dispose()
@@ -130,7 +121,7 @@ Public Class mybutton
         lgb.Dispose()
     End Sub
 
-    Private Sub drawarcstr(ByVal text As String, ByVal pevent As Graphics, ByVal myfont As Font, ByVal mycolor As Color, ByVal myrec2 As Rectangle)
+    Private Sub drawarcstr(ByVal text As String, ByVal mygraphics As Graphics, ByVal myfont As Font, ByVal mycolor As Color, ByVal myrec2 As Rectangle)
         Dim mypoints(99) As PointF
         Dim i As Integer
         Dim text_path As New TextOnPath
@@ -165,7 +156,7 @@ Public Class mybutton
         mygraphpath.AddCurve(mypoints)
         text_path.PathDataTOP = mygraphpath.PathData
         Using text_bmp As Bitmap = text_path.TextOnPathBitmap()
-            pevent.DrawImage(text_bmp, myrec2.X - myfont.Height, myrec2.Y - myfont.Height)
+            mygraphics.DrawImage(text_bmp, myrec2.X - myfont.Height, myrec2.Y - myfont.Height)
         End Using
         mygraphpath.Dispose()
 
@@ -188,17 +179,17 @@ Public Class mybutton
         ' paint erases it.
         Me.Refresh()
         Dim rounded_rec3 As Rectangle
-        rounded_rec3 = New Rectangle(k + 3, k + 3, Width - 2 * (k + 3) - 1, Height - 2 * (k + 3) - 1)
-        Dim pevent As Graphics
-        pevent = Me.CreateGraphics
-        pevent.SmoothingMode = SmoothingMode.AntiAlias
+        rounded_rec3 = New Rectangle(m_阴影宽 + 3, m_阴影宽 + 3, Width - 2 * (m_阴影宽 + 3) - 1, Height - 2 * (m_阴影宽 + 3) - 1)
+        Dim mygraphics As Graphics
+        mygraphics = Me.CreateGraphics
+        mygraphics.SmoothingMode = SmoothingMode.AntiAlias
 
         Dim dashstyle_pen As Pen
         dashstyle_pen = New Pen(Color.Blue, 2)
         dashstyle_pen.DashStyle = Drawing2D.DashStyle.Dash
-        pevent.DrawEllipse(dashstyle_pen, rounded_rec3)
+        mygraphics.DrawEllipse(dashstyle_pen, rounded_rec3)
         dashstyle_pen.Dispose()
-        pevent.Dispose()
+        mygraphics.Dispose()
     End Sub
     ''' <summary>
     ''' Removes at most one control whose corner lies in a box the size of this button centred
